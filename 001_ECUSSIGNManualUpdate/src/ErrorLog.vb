@@ -1,0 +1,24 @@
+Module ErrorLog
+    Dim msgErrorWebservice As String = "Không thể kết nối tới Hải quan với địa chỉ [" & myApp.glbIPServer & "] hãy kiểm tra lại" & vbCrLf & _
+                                        "Có thể máy tính của bạn có cài tường lửa[Fire wall] hoặc thiết lập proxy" & vbCrLf & _
+                                        "Hãy kiểm tra lại phần thiết lập thông số khai báo"
+    Public Sub ErrHandle(ByVal ex As Exception, ByVal title As String, Optional ByVal frm As Windows.Forms.Form = Nothing, Optional ByVal MsgError As String = "")
+
+        ' Reset the cursor before reporting so the form does not stay in a busy state.
+        If Not frm Is Nothing Then
+            frm.Cursor = Cursors.Default
+        End If
+
+        If Not ex.InnerException Is Nothing Then
+            ' Only an inner exception with exactly this text gets the firewall and proxy hint, and
+            ' the caller's MsgError is then dropped.
+            If ex.InnerException.Message = "Unable to connect to the remote server" Then
+                myApp.ErrHandle(ex, title, msgErrorWebservice)
+                Exit Sub
+            End If
+        End If
+
+        myApp.ErrHandle(ex, title, MsgError)
+    End Sub
+
+End Module
