@@ -1,0 +1,14 @@
+' Example: asks a Yes/No question with clsMyApp.MsgBox and, on Yes, reports a caught exception
+' with ErrHandle.
+Module Example
+    Sub Main()
+        Dim myApp As New clsMyApp
+        If myApp.MsgBox("Bạn có muốn thử báo lỗi không?", 4, 0) <> 6 Then Exit Sub
+        Try
+            Dim values() As Integer = {}
+            values(1) = 1
+        Catch ex As Exception
+            myApp.ErrHandle(ex, "Example", "Có lỗi khi thao tác")
+        End Try
+    End Sub
+End Module
