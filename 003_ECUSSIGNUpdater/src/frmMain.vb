@@ -150,7 +150,7 @@ Public Class frmMain
     End Sub
 
     Private Sub NotifyIcon1_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles NotifyIcon1.MouseDoubleClick
-
+        frmSYS_UpdateOnline.ShowDialog()
     End Sub
 
     Private Sub ThôngTinSảnPhẩmToolStripMenuItem_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ThôngTinSảnPhẩmToolStripMenuItem.Click

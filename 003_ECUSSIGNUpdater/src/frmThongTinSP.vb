@@ -1,0 +1,10 @@
+Public Class frmThongTinSP
+    Private Sub frmThongTinSP_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        lblSanPham.Text = Application.ProductName
+        lblPhienBan.Text = "Phiên bản: " & Application.ProductVersion
+    End Sub
+
+    Private Sub cmdDong_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDong.Click
+        Me.Close()
+    End Sub
+End Class
