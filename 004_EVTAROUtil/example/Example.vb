@@ -1,5 +1,5 @@
 ' Example: asks a Yes/No question with clsMyApp.MsgBox and, on Yes, reports a caught exception
-' with ErrHandle.
+' with ErrHandle, then opens frmSendError to send that error to the vendor.
 Module Example
     Sub Main()
         Dim myApp As New clsMyApp
@@ -9,6 +9,9 @@ Module Example
             values(1) = 1
         Catch ex As Exception
             myApp.ErrHandle(ex, "Example", "Có lỗi khi thao tác")
+            Dim frm As New frmSendError
+            frm.key_ErrorDescription = ex.ToString()
+            frm.ShowDialog()
         End Try
     End Sub
 End Module

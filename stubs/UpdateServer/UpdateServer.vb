@@ -1,6 +1,8 @@
-' Stand-in for the vendor's update server (updates.example, www.updates.example). The program's
-' fixed URLs reach it through http_proxy: it serves the files of the folder that it is given by
-' their URL path, so a run puts ecus/LastUpdate.txt and ecus/ECUSSIGNUpdateAuto.EXE there.
+' Stand-in for the vendor's update server (updates.example, www.updates.example) and error service
+' (errors.example). The program's fixed URLs reach it through http_proxy: it serves the files of the
+' folder that it is given by their URL path, so a run puts ecus/LastUpdate.txt and
+' ecus/ECUSSIGNUpdateAuto.EXE there, and it keeps each error report POSTed to
+' /ServiceError/ServiceError.asp in the folder ServiceError there, answering with an acknowledgement.
 ' Usage: UpdateServer.exe PORT FOLDER
 Imports System.IO
 Imports System.Net
@@ -29,7 +31,14 @@ Public Class UpdateServer
             Do
                 Dim context As HttpListenerContext = listener.GetContext()
                 Dim fileName As String = Path.Combine(folder, context.Request.Url.AbsolutePath.TrimStart("/"c))
-                If File.Exists(fileName) Then
+                If context.Request.HttpMethod = "POST" AndAlso context.Request.Url.AbsolutePath = "/ServiceError/ServiceError.asp" Then
+                    Dim reports As String = Directory.CreateDirectory(Path.GetDirectoryName(fileName)).FullName
+                    Using reader As New StreamReader(context.Request.InputStream)
+                        File.WriteAllText(Path.Combine(reports, "report-" & Now.Ticks & ".xml"), reader.ReadToEnd())
+                    End Using
+                    Dim data() As Byte = Text.Encoding.UTF8.GetBytes("<?xml version=""1.0""?><result>OK</result>")
+                    context.Response.OutputStream.Write(data, 0, data.Length)
+                ElseIf File.Exists(fileName) Then
                     Dim data() As Byte = File.ReadAllBytes(fileName)
                     context.Response.OutputStream.Write(data, 0, data.Length)
                 Else
