@@ -29,6 +29,7 @@ Public Class UpdaterTests
             Threading.Thread.Sleep(3000)
             Dim second As Process = Process.Start(start)
             Assert.True(second.WaitForExit(10000))
+            Assert.Equal(0, second.ExitCode)
             Assert.False(first.HasExited)
         Finally
             first.Kill()
