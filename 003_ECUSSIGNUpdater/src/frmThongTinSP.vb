@@ -1,7 +1,7 @@
 Public Class frmThongTinSP
     Private Sub frmThongTinSP_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        lblSanPham.Text = Application.ProductName
-        lblPhienBan.Text = "Phiên bản: " & Application.ProductVersion
+        lblSanPham.Text = myApp.APP_NAME
+        lblPhienBan.Text = "Phiên bản: " & myApp.glbVersion
     End Sub
 
     Private Sub cmdDong_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDong.Click
