@@ -16,10 +16,7 @@ Public Class ClsMyAppTests
     Public Sub ErrHandleLogsTheErrorAndShowsItsMessageAndStackTrace()
         Dim shown As String = Nothing
         Dim told As String = Nothing
-        OnShown(Of frmMsgBox)(Sub(f)
-                                  told = f.lblMsg.Text
-                                  f.cmdOK.PerformClick()
-                              End Sub)
+        OnMessage(Sub(text) told = text)
         OnShown(Of frmErrHandle)(Sub(f)
                                      shown = f.txtErrorDescription.Text
                                      f.cmdDong.PerformClick()

@@ -15,10 +15,7 @@ Public Class SendErrorTests
             frm.txtDienThoai.Text = phone
             frm.txtEmail.Text = "a@b.example"
             frm.txtErrComment.Text = description
-            OnShown(Of frmMsgBox)(Sub(f)
-                                      told = f.lblMsg.Text
-                                      f.cmdOK.PerformClick()
-                                  End Sub)
+            OnMessage(Sub(text) told = text)
             frm.cmdGuiLoi.PerformClick()
         End Using
         Return told

@@ -18,4 +18,12 @@ Module Ui
                                End Sub
         timer.Start()
     End Sub
+
+    ' Answers the next frmMsgBox with OK and hands its message to told.
+    Public Sub OnMessage(ByVal told As Action(Of String))
+        OnShown(Of frmMsgBox)(Sub(f)
+                                  told(f.lblMsg.Text)
+                                  f.cmdOK.PerformClick()
+                              End Sub)
+    End Sub
 End Module

@@ -186,10 +186,7 @@ Public Class UpdaterTests
     <Fact>
     Public Sub ErrorLogGivesTheFirewallHintWhenTheServerCantBeReached()
         Dim told As String = Nothing
-        OnShown(Of frmMsgBox)(Sub(f)
-                                  told = f.lblMsg.Text
-                                  f.cmdOK.PerformClick()
-                              End Sub)
+        OnMessage(Sub(text) told = text)
         OnShown(Of frmErrHandle)(Sub(f) f.cmdDong.PerformClick())
         ErrorLog.ErrHandle(New Exception("Lỗi", New Exception("Unable to connect to the remote server")), "Thử", Nothing, "Lời của nơi gọi")
         Assert.StartsWith("Không thể kết nối tới Hải quan với địa chỉ [updates.example]", told)
