@@ -29,9 +29,12 @@ Module Server
         WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & FreePort())
     End Sub
 
-    Public Sub Publish(ByVal lastUpdate As String, ByVal installer() As Byte)
+    ' The version is the installer's, which the updater compares with the running program's
+    ' (in tests xunit.console, 2.9.3.0).
+    Public Sub Publish(ByVal lastUpdate As String, ByVal installer() As Byte, Optional ByVal version As String = "10.0.0")
         Up()
         File.WriteAllText(Path.Combine(Folder, "ecus", "LastUpdate.txt"), lastUpdate)
+        File.WriteAllText(Path.Combine(Folder, "ecus", "ECUSSIGNUpdateAuto.txt"), version & "|ECUSSIGN")
         File.WriteAllBytes(Path.Combine(Folder, "ecus", "ECUSSIGNUpdateAuto.EXE"), installer)
     End Sub
 

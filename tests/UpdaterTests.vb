@@ -47,12 +47,16 @@ Public Class UpdaterTests
     End Sub
 
     <Fact>
-    Public Sub TheTimedCheckDownloadsNothingWhenCurrentOrOffline()
+    Public Sub TheTimedCheckDownloadsNothingWhenCurrentOlderOrOffline()
         Publish("20/12/2026", Installer)
         SetInstalled("20/12/2026")
         File.Delete(Downloaded)
         Assert.False(New frmMain().checkUpdateProduct())
         Assert.False(isInternetError)
+        Publish("20/12/2026", Installer, "1.0.0")
+        SetInstalled("01/12/2026")
+        Call New frmMain().checkUpdateProduct()
+        Assert.False(File.Exists(Downloaded))
         Down()
         SetInstalled("01/12/2026")
         Assert.False(New frmMain().checkUpdateProduct())
@@ -146,29 +150,52 @@ Public Class UpdaterTests
         End Using
     End Sub
 
-    ' Thực hiện ends the process that runs it, so the test runs itself again in a child runner.
-    <Fact>
-    Public Sub ThucHienStartsTheDownloadedInstallerAndEndsTheProgram()
-        If Environment.GetEnvironmentVariable("ECUS_THUC_HIEN") = "1" Then
-            OpenUpdateScreen().cmdCapNhat.PerformClick()
-            Return
-        End If
+    ' Thực hiện ends the process that runs it, so a test clicks it in a child runner that runs that
+    ' test alone, with the installer of this version published, and returns what the installer
+    ' wrote in the folder Update, or Nothing when it did not run.
+    Private Shared Function ClickThucHienInAChild(ByVal test As String, ByVal version As String, ByVal stale As Boolean) As String
         Dim update As String = Path.Combine(Application.StartupPath, "Update")
         If Directory.Exists(update) Then Directory.Delete(update, True)
         Directory.CreateDirectory(update)
-        Dim start As New ProcessStartInfo("mono", "xunit.console.exe Tests.dll -noappdomain -method " & GetType(UpdaterTests).FullName & "." & MethodBase.GetCurrentMethod().Name) With {.WorkingDirectory = Application.StartupPath, .UseShellExecute = False}
+        Dim installer As String = Repo("stubs/ECUSSIGNUpdateAuto/bin/Debug/net48/ECUSSIGNUpdateAuto.exe")
+        If stale Then File.Copy(installer, Path.Combine(update, "ECUSSIGNUpdateAuto.exe"))
+        Dim start As New ProcessStartInfo("mono", "xunit.console.exe Tests.dll -noappdomain -method " & GetType(UpdaterTests).FullName & "." & test) With {.WorkingDirectory = Application.StartupPath, .UseShellExecute = False}
         start.EnvironmentVariables("ECUS_THUC_HIEN") = "1"
-        Publish("20/12/2026", File.ReadAllBytes(Repo("stubs/ECUSSIGNUpdateAuto/bin/Debug/net48/ECUSSIGNUpdateAuto.exe")))
+        Publish("20/12/2026", File.ReadAllBytes(installer), version)
         start.EnvironmentVariables("http_proxy") = CType(Net.WebRequest.DefaultWebProxy, Net.WebProxy).Address.ToString()
         SetInstalled("01/12/2026")
         Dim child As Process = Process.Start(start)
         Assert.True(child.WaitForExit(60000))
         Dim ran As String = Path.Combine(update, "ECUSSIGNUpdateAuto.ran")
         For i As Integer = 1 To 50
-            If File.Exists(ran) Then Exit For
+            If File.Exists(ran) Then Return File.ReadAllText(ran)
             Threading.Thread.Sleep(200)
         Next
-        Assert.Equal("1", File.ReadAllText(ran))
+        Return Nothing
+    End Function
+
+    Private Shared Function InTheChild() As Boolean
+        If Environment.GetEnvironmentVariable("ECUS_THUC_HIEN") <> "1" Then Return False
+        OpenUpdateScreen().cmdCapNhat.PerformClick()
+        Return True
+    End Function
+
+    ' A running ECUSSIGN (here a copy of sleep by that name) is ended, so that the installer can
+    ' replace its files.
+    <Fact>
+    Public Sub ThucHienStartsTheDownloadedInstallerAndEndsTheProgramAndECUSSIGN()
+        If InTheChild() Then Return
+        Dim ecussign As String = Path.Combine(Folder, "ECUSSIGN")
+        File.Copy("/bin/sleep", ecussign, True)
+        Dim running As Process = Process.Start(ecussign, "60")
+        Assert.Equal("1", ClickThucHienInAChild(MethodBase.GetCurrentMethod().Name, "10.0.0", False))
+        Assert.True(running.WaitForExit(5000))
+    End Sub
+
+    <Fact>
+    Public Sub ThucHienRunsNoStaleInstallerWhenNothingNewerWasDownloaded()
+        If InTheChild() Then Return
+        Assert.Null(ClickThucHienInAChild(MethodBase.GetCurrentMethod().Name, "1.0.0", True))
     End Sub
 
     <Fact>
@@ -179,7 +206,7 @@ Public Class UpdaterTests
                                      shown = f.txtErrorDescription.Text
                                      f.cmdDong.PerformClick()
                                  End Sub)
-        Assert.True(New frmMain().CopyURLToFile("http://updates.example/ecus/Missing.EXE"))
+        Assert.False(New frmMain().CopyURLToFile("http://updates.example/ecus/Missing.EXE"))
         Assert.Contains("404", shown)
     End Sub
 

@@ -77,15 +77,16 @@ Public Class frmMain
         Dim AppName As String = Reflection.Assembly.GetEntryAssembly.GetName.Name
         CopyURLToFile = False
 
+        Dim objWebclient As New WebClient
         Try
-            Dim objStreamReader As StreamReader
-            Dim objWebclient As New WebClient
-            objStreamReader = New StreamReader(objWebclient.OpenRead(RemoteUri))
-            Dim line As String = objStreamReader.ReadToEnd()
-            objStreamReader.Close()
+            ' The installer's version text (version|...) is published beside it, as a .txt file.
+            Dim line As String
+            Using objStreamReader As New StreamReader(objWebclient.OpenRead(Path.ChangeExtension(RemoteUri, "txt")))
+                line = objStreamReader.ReadToEnd()
+            End Using
             If line <> "" Then
                 Dim aStr() As String = Split(line, "|")
-                If aStr(0) > Application.ProductVersion Then
+                If New Version(aStr(0)) > Reflection.Assembly.GetEntryAssembly.GetName.Version Then
                     If FileIO.FileSystem.FileExists(Application.StartupPath + "\ECUSSIGNUpdateAuto.exe") Then
                         Kill(Application.StartupPath + "\ECUSSIGNUpdateAuto.exe")
                     End If
@@ -100,7 +101,9 @@ Public Class frmMain
                 ErrHandle(ex, "CopyURLFile")
             Catch
             End Try
-            CopyURLToFile = True
+            CopyURLToFile = False
+        Finally
+            objWebclient.Dispose()
         End Try
         Return CopyURLToFile
     End Function

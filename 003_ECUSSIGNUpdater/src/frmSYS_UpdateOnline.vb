@@ -21,18 +21,18 @@ Public Class frmSYS_UpdateOnline
             txtMsg.Text = txtMsg.Text & vbCrLf & "Downloading ECUSSIGNUpdate ..."
             strMsg = txtMsg.Text
             lblTotalByte.Visible = True
-            CopyURLToFile("http://www.updates.example/ecus/ECUSSIGNUpdateAuto.EXE")
+            Dim downloaded As Boolean = CopyURLToFile("http://www.updates.example/ecus/ECUSSIGNUpdateAuto.EXE")
             ProgressBar1.Value = ProgressBar1.Maximum
             txtMsg.Text = txtMsg.Text & vbCrLf & "Thực hiện update ECUSSIGNUpdate ..."
-            If myFile.FileExists(Application.StartupPath & "\Update\ECUSSIGNUpdateAuto.exe") Then
-                Dim myRunUpdate As Process = GetaProcess("ECUSSIGNUpdater.exe")
+            If downloaded AndAlso myFile.FileExists(Application.StartupPath & "\Update\ECUSSIGNUpdateAuto.exe") Then
+                Dim myRunUpdate As Process = GetaProcess("ECUSSIGNUpdater")
                 If myRunUpdate IsNot Nothing Then
                     myRunUpdate.Kill()
                 End If
 
                 Process.Start(Application.StartupPath & "\Update\ECUSSIGNUpdateAuto.exe", 1)
 
-                myRunUpdate = GetaProcess("ECUSSIGN.exe")
+                myRunUpdate = GetaProcess("ECUSSIGN")
                 If myRunUpdate IsNot Nothing Then
                     myRunUpdate.Kill()
                 End If
@@ -56,28 +56,31 @@ Public Class frmSYS_UpdateOnline
         Dim appName As String = _
            appAssembly.GetName().Name
 
-        ' Tạo biến lỗi
+        ' Tạo biến kết quả: True khi đã tải được bản cập nhật
         Dim bError As Boolean = False
+        Dim mWebResponse As WebClient = New WebClient()
         Try
             Dim strCheck As String
 
-            Dim mWebResponse As WebClient = New WebClient()
-            Dim mReadStream As New IO.StreamReader(mWebResponse.OpenRead(RemoteUri))
-            strCheck = mReadStream.ReadToEnd
-            mReadStream.Close()
+            ' Thông tin phiên bản (version|...) của bản cài đặt nằm cạnh nó, trong tệp .txt
+            Using mReadStream As New IO.StreamReader(mWebResponse.OpenRead(Path.ChangeExtension(RemoteUri, "txt")))
+                strCheck = mReadStream.ReadToEnd
+            End Using
             If strCheck <> "" Then
                 Dim arrCheck() As String = Split(strCheck, "|")
-                If arrCheck(0) > Application.ProductVersion Then
+                If New Version(arrCheck(0)) > appAssembly.GetName().Version Then
                     mWebResponse.DownloadFile(RemoteUri, Application.StartupPath & "\Update\ECUSSIGNUpdateAuto.exe")
                     bError = True
                 End If
             End If
         Catch ex As Exception
-            bError = True
+            bError = False
             Try
                 ErrHandle(ex, "CopyURLFile")
             Catch
             End Try
+        Finally
+            mWebResponse.Dispose()
         End Try
         Return bError
     End Function
@@ -132,13 +135,13 @@ Public Class frmSYS_UpdateOnline
     Private Sub frmSYS_UpdateOnline_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
     End Sub
     ''' <summary>
-    ''' Lấy tiến trình theo tên
+    ''' Lấy tiến trình theo tên (không có đuôi .exe), trừ tiến trình này
     ''' </summary>
     ''' <param name="processname"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function GetaProcess(ByVal processname As String) As Process
-        Dim ProcessID As Process() = Process.GetProcessesByName(processname)
+        Dim ProcessID As Process() = Array.FindAll(Process.GetProcessesByName(processname), Function(p) p.Id <> Process.GetCurrentProcess().Id)
         If ProcessID.Length > 0 Then
             GetaProcess = ProcessID(0)
         Else

@@ -1,8 +1,9 @@
 ' Stand-in for the vendor's update server (updates.example, www.updates.example) and error service
 ' (errors.example). The program's fixed URLs reach it through http_proxy: it serves the files of the
-' folder that it is given by their URL path, so a run puts ecus/LastUpdate.txt and
-' ecus/ECUSSIGNUpdateAuto.EXE there, and it keeps each error report POSTed to
-' /ServiceError/ServiceError.asp in the folder ServiceError there, answering with an acknowledgement.
+' folder that it is given by their URL path, so a run puts ecus/LastUpdate.txt,
+' ecus/ECUSSIGNUpdateAuto.EXE and its version text ecus/ECUSSIGNUpdateAuto.txt there, and it keeps
+' each error report POSTed to /ServiceError/ServiceError.asp in the folder ServiceError there,
+' answering with an acknowledgement.
 ' Usage: UpdateServer.exe PORT FOLDER
 Imports System.IO
 Imports System.Net
