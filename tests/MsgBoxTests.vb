@@ -35,4 +35,22 @@ Public Class MsgBoxTests
         Next
         Assert.Equal(25 * 5, widths(1) - widths(0))
     End Sub
+
+    ' A Yes/No/Cancel line of 16 to 32 characters gets at least the width of a short one, which
+    ' the three buttons fit.
+    <Fact>
+    Public Sub YesNoCancelKeepsTheButtonsOnTheFormPastFifteenCharacters()
+        Dim widths As New List(Of Integer)
+        Dim yesLeft As Integer
+        For Each message As String In {"Lưu?", "Bạn có muốn lưu thay đổi?"}
+            OnShown(Of frmMsgBox)(Sub(f)
+                                      widths.Add(f.Width)
+                                      yesLeft = f.cmdYes.Left
+                                      f.cmdCancel.PerformClick()
+                                  End Sub)
+            Call New clsMyApp().MsgBox(message, 3, 0)
+        Next
+        Assert.True(widths(1) >= widths(0))
+        Assert.True(yesLeft >= 0)
+    End Sub
 End Class

@@ -26,24 +26,13 @@ Public Class frmMsgBox
                 MAXL = MostaL(Tnn).Length
             End If
         Next
-        ' Short messages halve every width, then widen the form again so the buttons fit. Three
-        ' 85-pixel buttons with 7-pixel gaps need 269 pixels.
+        ' Every width is halved, and widened again for lines past 15 characters; then the form is
+        ' widened again where the buttons need it. Three 85-pixel buttons with 7-pixel gaps need
+        ' 269 pixels.
         If MAXL <= 15 Then
             lblMsg.Width = CInt(lblMsg.Width - (lblMsg.Width / 2))
             Me.Width = CInt(Me.Width - (Me.Width / 2))
             Panel1.Width = CInt(Panel1.Width - (Panel1.Width / 2))
-            If StyleMessage = 4 Then
-                If Me.Width < 220 Then
-                    Me.Width = 220
-                    Panel1.Width = 220
-                End If
-            End If
-            If StyleMessage = 3 Then
-                If Me.Width < 320 Then
-                    Me.Width = 320
-                    Panel1.Width = 320
-                End If
-            End If
         Else
             ' Each character past 15 adds 5 pixels. For example, a 40-character line gives 25 * 5
             ' = 125, so the label becomes 300 / 2 + 125 = 275.
@@ -52,6 +41,18 @@ Public Class frmMsgBox
             lblMsg.Width = CInt((lblMsg.Width - (lblMsg.Width / 2)) + CMargen)
             Me.Width = CInt((Me.Width - (Me.Width / 2)) + CMargen)
             Panel1.Width = CInt((Panel1.Width - (Panel1.Width / 2)) + CMargen)
+        End If
+        If StyleMessage = 4 Then
+            If Me.Width < 220 Then
+                Me.Width = 220
+                Panel1.Width = 220
+            End If
+        End If
+        If StyleMessage = 3 Then
+            If Me.Width < 320 Then
+                Me.Width = 320
+                Panel1.Width = 320
+            End If
         End If
         ' StyleMessage 0, 4 and 3 match the MsgBoxStyle values for OK, YesNo and YesNoCancel.
         ' DefaultCommand 256 and 512 match DefaultButton2 and DefaultButton3.
