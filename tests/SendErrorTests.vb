@@ -40,6 +40,23 @@ Public Class SendErrorTests
         End Using
     End Sub
 
+    ' The phone that the user types and the company's name in Config.xml may hold & or <.
+    <Fact>
+    Public Sub AReportWithAnAmpersandIsSentAsWellFormedXml()
+        Up()
+        Dim config As String = Path.Combine(Application.StartupPath, "Config.xml")
+        File.WriteAllText(config, "<Config><HaiQuan /><UserInfo><Key_TenDN>Công ty A &amp; B</Key_TenDN></UserInfo><Key /></Config>")
+        Try
+            Assert.Equal("Đã gửi xong, cám ơn bạn đã gửi thông tin lỗi đến nhà cung cấp ", Send("Nguyễn Văn A", "0901 & <0902>", "Bấm nút thì lỗi"))
+        Finally
+            File.Delete(config)
+        End Try
+        Dim report As New Xml.XmlDocument
+        report.Load(Directory.GetFiles(Reports).Single())
+        Assert.Equal("Công ty A & B", report.SelectSingleNode("/root/thongTinDoanhNghiep/tenDN").InnerText)
+        Assert.Contains("Dien thoai: <B>0901 & <0902></B>", report.SelectSingleNode("/root/moTaLoi").InnerText)
+    End Sub
+
     <Theory>
     <InlineData("", "0901234567", "Bấm nút thì lỗi", "Bạn phải nhập người liên hệ")>
     <InlineData("Nguyễn Văn A", "", "Bấm nút thì lỗi", "Bạn phải nhập điện thoại người liên hệ")>

@@ -191,18 +191,20 @@ Public Class frmSendError
             oHeaderNode = doc.CreateElement("logFile")
             oHeaderNode.InnerText = LogFile
             oBodyNode.AppendChild(oHeaderNode)
-            oHeaderNode = doc.CreateElement("logFileData", "dt:dt='bin.base64'")
+            oHeaderNode = doc.CreateElement("logFileData")
             oBodyNode.AppendChild(oHeaderNode)
             oBinHexNode = oHeaderNode
+            oBinHexNode.SetAttribute("dt", "urn:schemas-microsoft-com:datatypes", "bin.base64")
             oHeaderNode.InnerText = System.Convert.ToBase64String(ReadFileAsByteArray(myApp.AppStartupPath & "\EcusErr.log"))
 
             oHeaderNode = doc.CreateElement("errorFile")
             oHeaderNode.InnerText = "error.rar"
             oBodyNode.AppendChild(oHeaderNode)
 
-            oHeaderNode = doc.CreateElement("errorFileData ", "dt:dt='bin.base64'")
+            oHeaderNode = doc.CreateElement("errorFileData")
             oBodyNode.AppendChild(oHeaderNode)
             oBinHexNode = oHeaderNode
+            oBinHexNode.SetAttribute("dt", "urn:schemas-microsoft-com:datatypes", "bin.base64")
             oHeaderNode.InnerText = System.Convert.ToBase64String(ReadFileAsByteArray(myApp.AppStartupPath & "\error.rar"))
 
             If FileIO.FileSystem.FileExists(myApp.AppStartupPath & "\Tempts\Error.HTML") Then
@@ -212,7 +214,7 @@ Public Class frmSendError
                 oHeaderNode = doc.CreateElement("logFileServerData")
                 oBodyNode.AppendChild(oHeaderNode)
                 oBinHexNode = oHeaderNode
-                oHeaderNode.InnerText = System.Convert.ToBase64String(ReadBinData(myApp.AppStartupPath & "\source.xml"))
+                oHeaderNode.InnerText = System.Convert.ToBase64String(ReadBinData(myApp.AppStartupPath & "\Tempts\Error.HTML"))
             End If
 
             doc.AppendChild(oBodyNode)
@@ -267,7 +269,7 @@ Public Class frmSendError
             lastUpdate = myApp.lastUpdate
             dateStartUse = ""
             doc = New XmlDocument
-            Dim xml As String = "<root xmlns:dt='urn:schemas-microsoft-com:datatypes'><app>" & myApp.APP_NAME & "</app><version>" & myApp.glbVersion & "</version>  <lastUpdate>" & lastUpdate & "</lastUpdate><dateStartUse></dateStartUse><maDoanhNghiep>" & maDoanhNghiep & "</maDoanhNghiep> <maHQ>" & maHQ & "</maHQ><tenHQ>" & myApp.FontUnicode2TCVN(tenHQ) & "</tenHQ><thongTinDoanhNghiep>SanPham:" & myApp.APP_NAME & "&lt;BR&gt;Version:" & myApp.glbVersion & "&lt;BR&gt;lastUpdate:" & lastUpdate & "&lt;BR&gt;dateStartUse:" & dateStartUse & "&lt;BR&gt;maHQ:" & maHQ & "&lt;BR&gt;tenHQ:" & myApp.FontUnicode2TCVN(tenHQ) & "&lt;BR&gt;MaDN:" & maDoanhNghiep & "&lt;BR&gt;TenDN:" & myApp.XMLData(tenDoanhNghiep, clsMyApp.MyDataType.StringType) & "&lt;BR&gt;DiaChi:" & myApp.XMLData(diaChi, clsMyApp.MyDataType.StringType) & "&lt;BR&gt;DienThoaiFax:" & dienThoaiFax & "&lt;BR&gt;Email:" & email & "&lt;BR&gt;NguoiLH:" & nguoiLienHe & "&lt;BR&gt;DT_NLH:" & dtNLH & "&lt;BR&gt;ProductionKey:" & productionKey & "&lt;BR&gt;<maDN>" & maDoanhNghiep & "</maDN><tenDN>" & tenDoanhNghiep & "</tenDN><diaChi>" & myApp.XMLData(diaChi, clsMyApp.MyDataType.StringType) & "</diaChi><dienThoaiFax>" & dienThoaiFax & "</dienThoaiFax><email>" & email & "</email><nguoiLH>" & nguoiLienHe & "</nguoiLH><DT_NLH>" & dtNLH & "</DT_NLH><productionKey>" & productionKey & "</productionKey></thongTinDoanhNghiep><moTaLoi>Nguoi lien he: &lt;B&gt;" & myApp.XMLData(txtNguoiLienHe.Text, clsMyApp.MyDataType.StringType) & "&lt;/B&gt;&lt;BR&gt;Dien thoai: &lt;B&gt;" & txtDienThoai.Text & "&lt;/B&gt;&lt;BR&gt;Email: &lt;B&gt; " & myApp.XMLData(txtEmail.Text, clsMyApp.MyDataType.StringType) & "&lt;/B&gt;&lt;BR&gt;====================KHACH HANG MO TA LOI ====================&lt;BR&gt;" & myApp.XMLData(txtErrComment.Text, clsMyApp.MyDataType.StringType) & "</moTaLoi><errorDescription>" & myApp.XMLData(txtErrTechnical.Text, clsMyApp.MyDataType.StringType) & "</errorDescription><logFile>EcusErr.log</logFile> <logFileData dt:dt='bin.base64'> " & System.Convert.ToBase64String(ReadBinData(myApp.AppStartupPath & "\EcusErr.log")) & " </logFileData> <errorFile>error.rar</errorFile><errorFileData dt:dt='bin.base64'>AA==</errorFileData></root>"
+            Dim xml As String = "<root xmlns:dt='urn:schemas-microsoft-com:datatypes'><app>" & myApp.APP_NAME & "</app><version>" & myApp.glbVersion & "</version>  <lastUpdate>" & myApp.XMLData(lastUpdate, clsMyApp.MyDataType.StringType) & "</lastUpdate><dateStartUse></dateStartUse><maDoanhNghiep>" & myApp.XMLData(maDoanhNghiep, clsMyApp.MyDataType.StringType) & "</maDoanhNghiep> <maHQ>" & myApp.XMLData(maHQ, clsMyApp.MyDataType.StringType) & "</maHQ><tenHQ>" & myApp.XMLData(myApp.FontUnicode2TCVN(tenHQ), clsMyApp.MyDataType.StringType) & "</tenHQ><thongTinDoanhNghiep>SanPham:" & myApp.APP_NAME & "&lt;BR&gt;Version:" & myApp.glbVersion & "&lt;BR&gt;lastUpdate:" & myApp.XMLData(lastUpdate, clsMyApp.MyDataType.StringType) & "&lt;BR&gt;dateStartUse:" & dateStartUse & "&lt;BR&gt;maHQ:" & myApp.XMLData(maHQ, clsMyApp.MyDataType.StringType) & "&lt;BR&gt;tenHQ:" & myApp.XMLData(myApp.FontUnicode2TCVN(tenHQ), clsMyApp.MyDataType.StringType) & "&lt;BR&gt;MaDN:" & myApp.XMLData(maDoanhNghiep, clsMyApp.MyDataType.StringType) & "&lt;BR&gt;TenDN:" & myApp.XMLData(tenDoanhNghiep, clsMyApp.MyDataType.StringType) & "&lt;BR&gt;DiaChi:" & myApp.XMLData(diaChi, clsMyApp.MyDataType.StringType) & "&lt;BR&gt;DienThoaiFax:" & myApp.XMLData(dienThoaiFax, clsMyApp.MyDataType.StringType) & "&lt;BR&gt;Email:" & myApp.XMLData(email, clsMyApp.MyDataType.StringType) & "&lt;BR&gt;NguoiLH:" & myApp.XMLData(nguoiLienHe, clsMyApp.MyDataType.StringType) & "&lt;BR&gt;DT_NLH:" & myApp.XMLData(dtNLH, clsMyApp.MyDataType.StringType) & "&lt;BR&gt;ProductionKey:" & myApp.XMLData(productionKey, clsMyApp.MyDataType.StringType) & "&lt;BR&gt;<maDN>" & myApp.XMLData(maDoanhNghiep, clsMyApp.MyDataType.StringType) & "</maDN><tenDN>" & myApp.XMLData(tenDoanhNghiep, clsMyApp.MyDataType.StringType) & "</tenDN><diaChi>" & myApp.XMLData(diaChi, clsMyApp.MyDataType.StringType) & "</diaChi><dienThoaiFax>" & myApp.XMLData(dienThoaiFax, clsMyApp.MyDataType.StringType) & "</dienThoaiFax><email>" & myApp.XMLData(email, clsMyApp.MyDataType.StringType) & "</email><nguoiLH>" & myApp.XMLData(nguoiLienHe, clsMyApp.MyDataType.StringType) & "</nguoiLH><DT_NLH>" & myApp.XMLData(dtNLH, clsMyApp.MyDataType.StringType) & "</DT_NLH><productionKey>" & myApp.XMLData(productionKey, clsMyApp.MyDataType.StringType) & "</productionKey></thongTinDoanhNghiep><moTaLoi>Nguoi lien he: &lt;B&gt;" & myApp.XMLData(txtNguoiLienHe.Text, clsMyApp.MyDataType.StringType) & "&lt;/B&gt;&lt;BR&gt;Dien thoai: &lt;B&gt;" & myApp.XMLData(txtDienThoai.Text, clsMyApp.MyDataType.StringType) & "&lt;/B&gt;&lt;BR&gt;Email: &lt;B&gt; " & myApp.XMLData(txtEmail.Text, clsMyApp.MyDataType.StringType) & "&lt;/B&gt;&lt;BR&gt;====================KHACH HANG MO TA LOI ====================&lt;BR&gt;" & myApp.XMLData(txtErrComment.Text, clsMyApp.MyDataType.StringType) & "</moTaLoi><errorDescription>" & myApp.XMLData(txtErrTechnical.Text, clsMyApp.MyDataType.StringType) & "</errorDescription><logFile>EcusErr.log</logFile> <logFileData dt:dt='bin.base64'> " & System.Convert.ToBase64String(ReadBinData(myApp.AppStartupPath & "\EcusErr.log")) & " </logFileData> <errorFile>error.rar</errorFile><errorFileData dt:dt='bin.base64'>AA==</errorFileData></root>"
 
             doc.LoadXml(xml)
             Dim svalue As String
@@ -329,14 +331,14 @@ Public Class frmSendError
     End Function
 
     Public Function ReadBinData(ByVal strFileName As String)
-        ' neu return null thi loi
+        ' neu loi thi tra ve mot byte 0, nhu tep rong
         Try
             Dim intF As Integer
             Dim strPicture() As Byte
             Dim lngFileSize As Long
 
             intF = FreeFile()
-            FileOpen(intF, strFileName, OpenMode.Binary, OpenAccess.ReadWrite)
+            FileOpen(intF, strFileName, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
             lngFileSize = FileLen(strFileName)
             If lngFileSize = 0 Then lngFileSize = 1
             ReDim strPicture(lngFileSize - 1)
@@ -344,7 +346,7 @@ Public Class frmSendError
             ReadBinData = strPicture
             FileClose(intF)
         Catch ex As Exception
-            ReadBinData = Nothing
+            ReadBinData = New Byte(0) {}
             myApp.MsgBox("ReadBinData Không thể gửi màn hình lỗi!", 0, 0)
         End Try
     End Function
