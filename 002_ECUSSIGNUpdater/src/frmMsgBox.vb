@@ -8,7 +8,6 @@ Public Class frmMsgBox
         Dim CMargen As Long
         Dim MostaL() As String
         Dim MAXL As Long
-        Dim NLin As Long
         Dim Tnn As Long
         lblMsg.Text = Message
         cmdOK.Visible = False
@@ -20,7 +19,6 @@ Public Class frmMsgBox
         ' Only Chr(13) separates lines, so a message without it is measured as one line.
         MostaL = Message.Split(Chr(13))
         MAXL = 0
-        NLin = 0
         For Tnn = 0 To MostaL.Length - 1
             If MAXL < MostaL(Tnn).Length Then
                 MAXL = MostaL(Tnn).Length
@@ -42,44 +40,42 @@ Public Class frmMsgBox
             Me.Width = CInt((Me.Width - (Me.Width / 2)) + CMargen)
             Panel1.Width = CInt((Panel1.Width - (Panel1.Width / 2)) + CMargen)
         End If
-        If StyleMessage = 4 Then
+        If StyleMessage = MsgBoxStyle.YesNo Then
             If Me.Width < 220 Then
                 Me.Width = 220
                 Panel1.Width = 220
             End If
         End If
-        If StyleMessage = 3 Then
+        If StyleMessage = MsgBoxStyle.YesNoCancel Then
             If Me.Width < 320 Then
                 Me.Width = 320
                 Panel1.Width = 320
             End If
         End If
-        ' StyleMessage 0, 4 and 3 match the MsgBoxStyle values for OK, YesNo and YesNoCancel.
-        ' DefaultCommand 256 and 512 match DefaultButton2 and DefaultButton3.
-        If StyleMessage = 0 Then
+        If StyleMessage = MsgBoxStyle.OkOnly Then
             Pic_info.Visible = True
             cmdOK.Visible = True
             cmdOK.Left = CInt((Panel1.Width - cmdOK.Width) / 2)
-            If DefaultCommand = 0 Then
+            If DefaultCommand = MsgBoxStyle.DefaultButton1 Then
                 Me.AcceptButton = cmdOK
             End If
-            ' Escape clicks OK, so it also returns 1.
+            ' Escape clicks OK, so it also returns MsgBoxResult.Ok.
             Me.CancelButton = cmdOK
-        ElseIf StyleMessage = 4 Then
+        ElseIf StyleMessage = MsgBoxStyle.YesNo Then
             Pic_Question.Visible = True
             cmdYes.Visible = True
             cmdNo.Visible = True
             cmdYes.Left = CInt((Panel1.Width - (cmdYes.Width * 2)) / 2)
             cmdNo.Left = cmdYes.Left + cmdYes.Width + 7
-            If DefaultCommand = 0 Then
+            If DefaultCommand = MsgBoxStyle.DefaultButton1 Then
                 Me.AcceptButton = cmdYes
-            ElseIf DefaultCommand = 256 Then
+            ElseIf DefaultCommand = MsgBoxStyle.DefaultButton2 Then
                 Me.AcceptButton = cmdNo
             Else
                 Me.AcceptButton = cmdYes
             End If
             Me.CancelButton = cmdNo
-        ElseIf StyleMessage = 3 Then
+        ElseIf StyleMessage = MsgBoxStyle.YesNoCancel Then
             Pic_Question.Visible = True
             cmdYes.Visible = True
             cmdNo.Visible = True
@@ -87,11 +83,11 @@ Public Class frmMsgBox
             cmdYes.Left = CInt((Panel1.Width - (cmdYes.Width * 3)) / 2)
             cmdNo.Left = cmdYes.Left + cmdYes.Width + 7
             cmdCancel.Left = cmdNo.Left + cmdNo.Width + 7
-            If DefaultCommand = 0 Then
+            If DefaultCommand = MsgBoxStyle.DefaultButton1 Then
                 Me.AcceptButton = cmdYes
-            ElseIf DefaultCommand = 256 Then
+            ElseIf DefaultCommand = MsgBoxStyle.DefaultButton2 Then
                 Me.AcceptButton = cmdNo
-            ElseIf DefaultCommand = 512 Then
+            ElseIf DefaultCommand = MsgBoxStyle.DefaultButton3 Then
                 Me.AcceptButton = cmdCancel
             Else
                 Me.AcceptButton = cmdYes
@@ -104,23 +100,22 @@ Public Class frmMsgBox
     End Sub
 
     Private Sub cmdYes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdYes.Click
-        ' The results 6, 7, 2 and 1 match MsgBoxResult Yes, No, Cancel and OK.
-        ResultMessage = 6
+        ResultMessage = MsgBoxResult.Yes
         Me.Close()
     End Sub
 
     Private Sub cmdNo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNo.Click
-        ResultMessage = 7
+        ResultMessage = MsgBoxResult.No
         Me.Close()
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
-        ResultMessage = 2
+        ResultMessage = MsgBoxResult.Cancel
         Me.Close()
     End Sub
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
-        ResultMessage = 1
+        ResultMessage = MsgBoxResult.Ok
         Me.Close()
     End Sub
 End Class
