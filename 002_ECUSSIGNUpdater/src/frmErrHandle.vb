@@ -15,7 +15,7 @@ Public Class frmErrHandle
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDong.Click
+    Private Sub cmdDong_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDong.Click
         Me.Close()
     End Sub
 End Class

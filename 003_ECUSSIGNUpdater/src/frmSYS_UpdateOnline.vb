@@ -8,11 +8,11 @@ Public Class frmSYS_UpdateOnline
     Dim NewDateUpdate As Date
     Private strMsg As String
     Public lastUpdate As String
-    Private Sub btnDong_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDong.Click
+    Private Sub cmdDong_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDong.Click
         Me.Close()
     End Sub
 
-    Private Sub btnCapNhat_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCapNhat.Click
+    Private Sub cmdCapNhat_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCapNhat.Click
         Try
             Dim myFile As New Microsoft.VisualBasic.FileIO.FileSystem
             cmdRefresh.Enabled = False
@@ -84,7 +84,7 @@ Public Class frmSYS_UpdateOnline
         End Try
         Return bError
     End Function
-    Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRefresh.Click
+    Private Sub cmdRefresh_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRefresh.Click
         ThongBaoPhienBanMoi()
     End Sub
     Public Sub ThongBaoPhienBanMoi()
