@@ -52,37 +52,33 @@ Public Class frmSYS_UpdateOnline
         Dim appAssembly As System.Reflection.Assembly = _
            System.Reflection.Assembly.GetEntryAssembly()
 
-        ' Lấy tên đang thực thi
-        Dim appName As String = _
-           appAssembly.GetName().Name
-
-        ' Tạo biến kết quả: True khi đã tải được bản cập nhật
-        Dim bError As Boolean = False
-        Dim mWebResponse As WebClient = New WebClient()
+        ' Tạo biến kết quả
+        Dim bDownloaded As Boolean = False
+        Dim mWebClient As WebClient = New WebClient()
         Try
             Dim strCheck As String
 
             ' Thông tin phiên bản (version|...) của bản cài đặt nằm cạnh nó, trong tệp .txt
-            Using mReadStream As New IO.StreamReader(mWebResponse.OpenRead(Path.ChangeExtension(RemoteUri, "txt")))
+            Using mReadStream As New IO.StreamReader(mWebClient.OpenRead(Path.ChangeExtension(RemoteUri, "txt")))
                 strCheck = mReadStream.ReadToEnd
             End Using
             If strCheck <> "" Then
                 Dim arrCheck() As String = Split(strCheck, "|")
                 If New Version(arrCheck(0)) > appAssembly.GetName().Version Then
-                    mWebResponse.DownloadFile(RemoteUri, Application.StartupPath & "\Update\ECUSSIGNUpdateAuto.exe")
-                    bError = True
+                    mWebClient.DownloadFile(RemoteUri, Application.StartupPath & "\Update\ECUSSIGNUpdateAuto.exe")
+                    bDownloaded = True
                 End If
             End If
         Catch ex As Exception
-            bError = False
+            bDownloaded = False
             Try
                 ErrHandle(ex, "CopyURLFile")
             Catch
             End Try
         Finally
-            mWebResponse.Dispose()
+            mWebClient.Dispose()
         End Try
-        Return bError
+        Return bDownloaded
     End Function
     Private Sub cmdRefresh_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRefresh.Click
         ThongBaoPhienBanMoi()
@@ -141,9 +137,9 @@ Public Class frmSYS_UpdateOnline
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function GetaProcess(ByVal processname As String) As Process
-        Dim ProcessID As Process() = Array.FindAll(Process.GetProcessesByName(processname), Function(p) p.Id <> Process.GetCurrentProcess().Id)
-        If ProcessID.Length > 0 Then
-            GetaProcess = ProcessID(0)
+        Dim processes As Process() = Array.FindAll(Process.GetProcessesByName(processname), Function(p) p.Id <> Process.GetCurrentProcess().Id)
+        If processes.Length > 0 Then
+            GetaProcess = processes(0)
         Else
             GetaProcess = Nothing
         End If
