@@ -20,8 +20,7 @@ Public Class frmMain
 
         If isShow = False Then Exit Sub
 
-        Dim sReturn As Boolean
-        sReturn = checkUpdateProduct()
+        checkUpdateProduct()
     End Sub
 
     Public Function checkUpdateProduct() As Boolean
@@ -74,7 +73,6 @@ Public Class frmMain
         End Try
     End Function
     Public Function CopyURLToFile(ByVal RemoteUri As String) As Boolean
-        Dim AppName As String = Reflection.Assembly.GetEntryAssembly.GetName.Name
         CopyURLToFile = False
 
         Dim objWebclient As New WebClient
@@ -91,8 +89,7 @@ Public Class frmMain
                         Kill(Application.StartupPath + "\ECUSSIGNUpdateAuto.exe")
                     End If
                     objWebclient.DownloadFile(RemoteUri, Application.StartupPath + "\ECUSSIGNUpdateAuto.exe")
-                    Dim tmpStr As String = Format(newDate, "dd/MM/yyyy")
-                    RegWriteRegistry(Reg_Key_LocalMachine, Reg_Key_ECUSVAR, "DateDownload", tmpStr)
+                    RegWriteRegistry(Reg_Key_LocalMachine, Reg_Key_ECUSVAR, "DateDownload", Format(newDate, "dd/MM/yyyy"))
                     CopyURLToFile = True
                 End If
             End If
