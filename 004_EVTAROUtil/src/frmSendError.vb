@@ -334,16 +334,16 @@ Public Class frmSendError
         ' neu loi thi tra ve mot byte 0, nhu tep rong
         Try
             Dim intF As Integer
-            Dim strPicture() As Byte
+            Dim bytData() As Byte
             Dim lngFileSize As Long
 
             intF = FreeFile()
             FileOpen(intF, strFileName, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
             lngFileSize = FileLen(strFileName)
             If lngFileSize = 0 Then lngFileSize = 1
-            ReDim strPicture(lngFileSize - 1)
-            FileGet(intF, strPicture)
-            ReadBinData = strPicture
+            ReDim bytData(lngFileSize - 1)
+            FileGet(intF, bytData)
+            ReadBinData = bytData
             FileClose(intF)
         Catch ex As Exception
             ReadBinData = New Byte(0) {}
