@@ -6,9 +6,9 @@ Public Class frmMsgBox
     Private Sub frmMsgBox_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim NSpace As Long
         Dim CMargen As Long
-        Dim MostaL() As String
+        Dim MsgLines() As String
         Dim MAXL As Long
-        Dim Tnn As Long
+        Dim iLine As Long
         lblMsg.Text = Message
         cmdOK.Visible = False
         cmdYes.Visible = False
@@ -17,11 +17,11 @@ Public Class frmMsgBox
         Pic_info.Visible = False
         Pic_Question.Visible = False
         ' Only Chr(13) separates lines, so a message without it is measured as one line.
-        MostaL = Message.Split(Chr(13))
+        MsgLines = Message.Split(Chr(13))
         MAXL = 0
-        For Tnn = 0 To MostaL.Length - 1
-            If MAXL < MostaL(Tnn).Length Then
-                MAXL = MostaL(Tnn).Length
+        For iLine = 0 To MsgLines.Length - 1
+            If MAXL < MsgLines(iLine).Length Then
+                MAXL = MsgLines(iLine).Length
             End If
         Next
         ' Every width is halved, and widened again for lines past 15 characters; then the form is
