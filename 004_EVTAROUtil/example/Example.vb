@@ -3,7 +3,7 @@
 Module Example
     Sub Main()
         Dim myApp As New clsMyApp
-        If myApp.MsgBox("Bạn có muốn thử báo lỗi không?", 4, 0) <> 6 Then Exit Sub
+        If myApp.MsgBox("Bạn có muốn thử báo lỗi không?", MsgBoxStyle.YesNo, MsgBoxStyle.DefaultButton1) <> MsgBoxResult.Yes Then Exit Sub
         Try
             Dim values() As Integer = {}
             values(1) = 1
